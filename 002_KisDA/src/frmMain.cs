@@ -52,7 +52,7 @@ namespace KisDA
 
             // Now ready to do the download and archiving
             // 0. update setting.xml
-            utility.ini3.setINI("Parameters", "arcDate", txtArcDate.Text);
+            utility.ini3.WriteString("Parameters", "arcDate", txtArcDate.Text);
 
             // 1. log_write
             s = "\t**** Downloading: " + txtArcDate.Text + " data ****\r\n";
@@ -83,7 +83,7 @@ namespace KisDA
                 txt1.Text += s;
             }
 
-            String rawfolder = utility.ini3.getINI("Path", "rawSiteFolder", "");
+            String rawfolder = utility.ini3.GetString("Path", "rawSiteFolder", "");
             s = "\tFile Saved at: " + rawfolder + "\r\n";
             utility.logwrite(s);
             txt1.Text += s;
@@ -98,17 +98,17 @@ namespace KisDA
             // Last: increment date by one
             dt = dt.AddDays(1);
             txtArcDate.Text = dt.ToString("d");
-            utility.ini3.setINI("Parameters", "arcDate", dt.ToString("d"));
+            utility.ini3.WriteString("Parameters", "arcDate", dt.ToString("d"));
         }
 
 
         private void archSingleDay(DateTime archivingDate, out bool emptyData)
         {
-            int siteID = int.Parse(utility.ini3.getINI("Site", "siteID", ""));
-            string rawfolder = utility.ini3.getINI("Path", "rawSiteFolder", "");
-            string siteIP = "http://" + utility.ini3.getINI("Site", "dlIP", "");
-            string username = utility.ini3.getINI("Site", "dlUsername", "");
-            string pwd = utility.ini3.getINI("Site", "dlPassword", "");
+            int siteID = int.Parse(utility.ini3.GetString("Site", "siteID", ""));
+            string rawfolder = utility.ini3.GetString("Path", "rawSiteFolder", "");
+            string siteIP = "http://" + utility.ini3.GetString("Site", "dlIP", "");
+            string username = utility.ini3.GetString("Site", "dlUsername", "");
+            string pwd = utility.ini3.GetString("Site", "dlPassword", "");
 
             string webRequestPath = "";
             string StringArchDate = String.Format("{0:yyyy-MM-dd}", archivingDate);
@@ -345,7 +345,7 @@ namespace KisDA
                 txt1.Text = s;
 
 
-                String lastArcDtStr = utility.ini3.getINI("Parameters", "lastArcDate", "");
+                String lastArcDtStr = utility.ini3.GetString("Parameters", "lastArcDate", "");
                 DateTime lastArcDt;
 
                 bool res = DateTime.TryParse(lastArcDtStr, out lastArcDt);
@@ -375,7 +375,7 @@ namespace KisDA
 
 
                     // report
-                    String rawfolder = utility.ini3.getINI("Path", "rawSiteFolder", "");
+                    String rawfolder = utility.ini3.GetString("Path", "rawSiteFolder", "");
                     s = "\tFile Saved at: " + rawfolder + "\r\n";
                     utility.logwrite(s);
 
@@ -489,7 +489,7 @@ namespace KisDA
 
             // all down, then log and show message
             // save the current date in setting.xml for next continuation (now set the setting button click for parameter setting)
-            utility.ini3.setINI("Parameters", "arcDate", txtArcDate.Text);
+            utility.ini3.WriteString("Parameters", "arcDate", txtArcDate.Text);
 
             s = "Downloading of 10 days of WIM data completed!";
             utility.logwrite("\t" + s + "\r\n");
@@ -515,7 +515,7 @@ namespace KisDA
             try
             {
                 String lastArcDate = "";
-                lastArcDate = utility.ini3.getINI("Parameters", "lastArcDate", "");
+                lastArcDate = utility.ini3.GetString("Parameters", "lastArcDate", "");
                 dtLastArc = DateTime.Parse(lastArcDate);
             }
             catch (Exception ex)
@@ -592,7 +592,7 @@ namespace KisDA
 
 
                 // save the current date in setting.xml instantly because the program may exit by unhandled exception reason
-                utility.ini3.setINI("Parameters", "lastArcDate", dtArc.ToString("d"));
+                utility.ini3.WriteString("Parameters", "lastArcDate", dtArc.ToString("d"));
 
                 // Increment archiving date after done with a single day
                 dtArc = dtArc.AddDays(1);
@@ -602,7 +602,7 @@ namespace KisDA
 
             // all down
             // save the current date in setting.xml for next continuation (now set the setting button click for parameter setting)
-            utility.ini3.setINI("Parameters", "arcDate", txtArcDate.Text);
+            utility.ini3.WriteString("Parameters", "arcDate", txtArcDate.Text);
         }
 
 
