@@ -227,7 +227,7 @@ namespace KisDA
                         s = s + temp + ",";
 
                     temp = subitem[21];  // save Speed
-                    if (subitem[24] == "km/h")
+                    if (subitem[25] == "km/h")
                     {
                         double sMPH = Convert.ToDouble(temp); sMPH *= kmh2mph;
                         s = s + sMPH.ToString("F1") + ",";
