@@ -26,6 +26,12 @@ namespace KisDA.Tests
             return Process.Start(start);
         }
 
+        private static void RunToTheEnd(string dir, string argument)
+        {
+            using (Process program = Start(dir, argument))
+                Assert.True(program.WaitForExit(120000), "the program did not quit");
+        }
+
         private static string[] VehicleIds(string kisFile)
         {
             return File.ReadAllLines(kisFile).Select(line => line.Split(',')[0]).ToArray();
@@ -35,8 +41,7 @@ namespace KisDA.Tests
         public void ScheduledRunArchivesEachDayUpToYesterday()
         {
             string dir = _logger.NewProgramFolder("admin", DataLogger.TwoDaysAgo.AddDays(-1).ToString("d"));
-            using (Process program = Start(dir, "-auto"))
-                Assert.True(program.WaitForExit(120000), "the scheduled run did not quit");
+            RunToTheEnd(dir, "-auto");
 
             Assert.Contains("Scheduled run at", File.ReadAllText(Path.Combine(dir, "log.txt")));
             Assert.Equal(new[] { "VehID", "11", "12" }, VehicleIds(Path.Combine(dir, DataLogger.TwoDaysAgo.ToString("yyyyMMdd") + ".007.kis")));
@@ -48,8 +53,7 @@ namespace KisDA.Tests
         public void AnUnknownArgumentIsLoggedAndTheProgramQuits()
         {
             string dir = _logger.NewProgramFolder("admin", DataLogger.TwoDaysAgo.AddDays(-1).ToString("d"));
-            using (Process program = Start(dir, "-now"))
-                Assert.True(program.WaitForExit(120000), "the program did not quit");
+            RunToTheEnd(dir, "-now");
 
             Assert.Contains("unknown command line argument was received: -now", File.ReadAllText(Path.Combine(dir, "log.txt")));
             Assert.Empty(Directory.GetFiles(dir, "*.kis"));
