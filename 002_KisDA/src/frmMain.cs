@@ -137,47 +137,54 @@ namespace KisDA
             emptyData = true;
             bool emptyHourlydata;
 
-            for (int i = 0; i < 24; i++)
+            // the output file and the progress window are closed even when a download fails
+            try
             {
-                if (i == 23)
-                    webRequestPath = string.Format("/export/stge{0}%20{1:D2}:00:00.stle{2}%20{3:D2}:59:59/-h", StringArchDate, i, StringArchDate, i);
-                else
-                    webRequestPath = string.Format("/export/stge{0}%20{1:D2}:00:00.stlt{2}%20{3:D2}:00:00/-h", StringArchDate, i, StringArchDate, i + 1);
+                for (int i = 0; i < 24; i++)
+                {
+                    if (i == 23)
+                        webRequestPath = string.Format("/export/stge{0}%20{1:D2}:00:00.stle{2}%20{3:D2}:59:59/-h", StringArchDate, i, StringArchDate, i);
+                    else
+                        webRequestPath = string.Format("/export/stge{0}%20{1:D2}:00:00.stlt{2}%20{3:D2}:00:00/-h", StringArchDate, i, StringArchDate, i + 1);
 
-                txt1.Text += i.ToString() + ",";
-                Application.DoEvents();
+                    txt1.Text += i.ToString() + ",";
+                    Application.DoEvents();
 
-                // Direct GET from the website
-                Uri geturi = new Uri(siteIP + webRequestPath);
-                DigestClient.DigestHttpWebRequest request = new DigestClient.DigestHttpWebRequest(username, pwd);
-                request.Method = "GET";
-                HttpWebResponse response = request.GetResponse(geturi);
+                    // Direct GET from the website
+                    Uri geturi = new Uri(siteIP + webRequestPath);
+                    DigestClient.DigestHttpWebRequest request = new DigestClient.DigestHttpWebRequest(username, pwd);
+                    request.Method = "GET";
+                    HttpWebResponse response = request.GetResponse(geturi);
 
-                Stream StreamResponse = response.GetResponseStream();
-                StreamReader SReader = new StreamReader(StreamResponse);
+                    Stream StreamResponse = response.GetResponseStream();
+                    StreamReader SReader = new StreamReader(StreamResponse);
 
-                string DLraw1rPath = _appPath + "\\DLrawdata" + i.ToString() + ".txt";
+                    string DLraw1rPath = _appPath + "\\DLrawdata" + i.ToString() + ".txt";
 
-                // save as a text file
-                StreamWriter SW = new StreamWriter(DLraw1rPath);
-                SW.Write(SReader.ReadToEnd());
-                SW.Close();
-                SReader.Close();
+                    // save as a text file
+                    StreamWriter SW = new StreamWriter(DLraw1rPath);
+                    SW.Write(SReader.ReadToEnd());
+                    SW.Close();
+                    SReader.Close();
 
-                // Process and section downloaded data
-                hourlyProcessing(DLraw1rPath, swDLCsv, out emptyHourlydata);
+                    // Process and section downloaded data
+                    hourlyProcessing(DLraw1rPath, swDLCsv, out emptyHourlydata);
 
-                // if there is one hour data avaiable, then emptyData = false (no more emptyData)
-                if (!emptyHourlydata)
-                    emptyData = false;
+                    // if there is one hour data avaiable, then emptyData = false (no more emptyData)
+                    if (!emptyHourlydata)
+                        emptyData = false;
 
-                // increment progress bar
-                frmp.progressBar1.Value = i + 1;
+                    // increment progress bar
+                    frmp.progressBar1.Value = i + 1;
+                }
+
+                txt1.Text += "\r\n"; // End
             }
-
-            txt1.Text += "\r\n"; // End
-            frmp.Close();
-            swDLCsv.Close();
+            finally
+            {
+                frmp.Close();
+                swDLCsv.Close();
+            }
         }
 
 

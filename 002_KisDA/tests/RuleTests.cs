@@ -1,7 +1,9 @@
 using System;
 using System.IO;
 using System.Net;
+using System.Linq;
 using System.Reflection;
+using System.Windows.Forms;
 using Xunit;
 
 namespace KisDA.Tests
@@ -82,6 +84,9 @@ namespace KisDA.Tests
                 var refused = Assert.Throws<WebException>(() => Call(form, "archSingleDay", new object[] { DataLogger.TwoDaysAgo, null }));
                 Assert.Equal(HttpStatusCode.Unauthorized, ((HttpWebResponse)refused.Response).StatusCode);
             }
+            // the output file is closed with its header, and the progress window with it
+            Assert.Single(File.ReadAllLines(Path.Combine(frmMain._appPath, DataLogger.TwoDaysAgo.ToString("yyyyMMdd") + ".007.kis")));
+            Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), form => form is frmProgress);
         }
 
         [Fact]
