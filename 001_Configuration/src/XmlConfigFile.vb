@@ -1313,11 +1313,12 @@ Public Class XmlConfigFile
         End If
 
         ' write all settings
+        Dim xWrite As XmlTextWriter = Nothing
         Try
             ' Declining the overwrite above returns True with the existing file untouched, so True
             ' means a file is there, not that one was written. The declaration names ISO-8859-2,
             ' the encoding the text is written in.
-            Dim xWrite As New XmlTextWriter(Path, System.Text.Encoding.GetEncoding("ISO-8859-2"))
+            xWrite = New XmlTextWriter(Path, System.Text.Encoding.GetEncoding("ISO-8859-2"))
             With xWrite
                 .Formatting = Formatting.Indented     'Setup indenting to make config file nice and readable
                 .Indentation = 4
@@ -1342,7 +1343,8 @@ Public Class XmlConfigFile
             End With
         Catch ex As Exception
             ' Any exception while writing, such as an unwritable path, is shown in a dialog and
-            ' turned into False.
+            ' turned into False. A writer already opened is closed, so the file is not left locked.
+            If xWrite IsNot Nothing Then xWrite.Close()
             MsgBox("Unable to create file.", MsgBoxStyle.Critical)
             Return False
         End Try

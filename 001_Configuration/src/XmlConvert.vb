@@ -69,7 +69,7 @@ Public Class XmlConvert
                 ' Mid from position 3 takes the four hex digits, so "_x0032_" gives &H0032, which
                 ' is "2".
                 hexValue = "&H" & Mid(hexValue, 3, 4)
-                replace = Chr(CInt(hexValue))
+                replace = ChrW(CInt(hexValue))
                 title = changeCharacter(title, replaceMatch.Value, replace, True)
             Next
         End If
@@ -107,7 +107,8 @@ Public Class XmlConvert
                     startIndex = foundIndex + Len(replaceString)
                 End If
 
-                flag = Not onlyFirst
+                ' A skipped "&amp;" does not count as the first occurrence, so the search goes on.
+                flag = Not onlyFirst Or Not change
             Else
                 flag = False
             End If
