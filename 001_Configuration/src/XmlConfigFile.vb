@@ -46,6 +46,9 @@ Public Class XmlConfigFile
             Return [default]
         End If
 
+        ' encode the attribute name, as writeAttribute does
+        attribute = XmlConvert.TitleEncode(attribute)
+
         Dim attributeNode As XmlAttribute = node.Attributes(attribute)
 
         ' checks for existense of the attribute
@@ -118,9 +121,9 @@ Public Class XmlConfigFile
 
         ' iterate through the childnodes and add values
         Dim nodes As XmlNodeList = currentNode.ChildNodes
-        ' ChildNodes holds every child, not just elements, so a comment inside a section is listed
-        ' under the name "#comment".
+        ' ChildNodes holds every child, not just elements; a comment is no key or section.
         For i As Integer = 0 To nodes.Count - 1
+            If nodes.Item(i).NodeType <> XmlNodeType.Element Then Continue For
 
             ' should the names be unique or not
             If unique = True Then
@@ -323,9 +326,10 @@ Public Class XmlConfigFile
             Return False
         End If
 
-        ' encode the section and key
+        ' encode the section, key and attribute
         section = XmlConvert.TitleEncode(section)
         key = XmlConvert.TitleEncode(key)
+        attribute = XmlConvert.TitleEncode(attribute)
 
         ' declare temporary variables
         Dim keyNode As XmlNode

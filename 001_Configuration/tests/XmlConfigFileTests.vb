@@ -106,6 +106,11 @@ Public Class XmlConfigFileTests
         Dim all As ConfigList = config.GetAll()
         Assert.Equal({"S", "S", "S", "S", "T"}, all.Cast(Of ConfigItem)().Select(Function(item) item.Section).ToArray())
         Assert.Equal({-1, 2, -1, 3, -1}, Ids(all))
+
+        ' a comment in the file is neither a section nor a key
+        config = Open("<configuration><!-- c --><S><!-- c --><k>v</k></S></configuration>")
+        Assert.Equal({"k"}, Keys(config.GetKeyNames("S")))
+        Assert.Equal({"v"}, Values(config.GetAll()))
     End Sub
 
     <Fact>
@@ -130,19 +135,23 @@ Public Class XmlConfigFileTests
         Dim config As XmlConfigFile = Open(Sample)
 
         Assert.True(config.WriteSectionAttribute("S", "kind", "main"))
+        Assert.True(config.WriteSectionAttribute("S", "display name", "Main"))
         Assert.True(config.WriteKeyAttribute("S", "count", "unit", "kg"))
         Assert.True(config.WriteKeyAttribute("S", "name", 2, "unit", "lb"))
         config = Reopen(config)
         Assert.Equal("main", config.GetSectionAttribute("S", "kind", "d"))
+        Assert.Equal("Main", config.GetSectionAttribute("S", "display name", "d"))
         Assert.Equal("kg", config.GetKeyAttribute("S", "count", "unit", "d"))
         Assert.Equal("lb", config.GetKeyAttribute("S", "name", 2, "unit", "d"))
         Assert.Equal("d", config.GetKeyAttribute("S", "name", "unit", "d"))
 
         Assert.True(config.DeleteSectionAttribute("S", "kind"))
+        Assert.True(config.DeleteSectionAttribute("S", "display name"))
         Assert.True(config.DeleteKeyAttribute("S", "count", "unit"))
         Assert.True(config.DeleteKeyAttribute("S", "name", 2, "unit"))
         config = Reopen(config)
         Assert.Equal("d", config.GetSectionAttribute("S", "kind", "d"))
+        Assert.Equal("d", config.GetSectionAttribute("S", "display name", "d"))
         Assert.Equal("d", config.GetKeyAttribute("S", "count", "unit", "d"))
         Assert.Equal("d", config.GetKeyAttribute("S", "name", 2, "unit", "d"))
     End Sub
