@@ -16,7 +16,7 @@ namespace KisDA
         public static string _appPath;
 
         double meter2inch = 39.37007874; // meter to inch
-        double kmh2mph = 0.62137119224;  // kmJ/h to mile/h
+        double kmh2mph = 0.62137119224;  // km/h to mile/h
         double kg2lb = 2.2046226218;  // kg to lb
 
         public frmMain()
@@ -159,16 +159,16 @@ namespace KisDA
                     Stream StreamResponse = response.GetResponseStream();
                     StreamReader SReader = new StreamReader(StreamResponse);
 
-                    string DLraw1rPath = _appPath + "\\DLrawdata" + i.ToString() + ".txt";
+                    string DLrawdataPath = _appPath + "\\DLrawdata" + i.ToString() + ".txt";
 
                     // save as a text file
-                    StreamWriter SW = new StreamWriter(DLraw1rPath);
+                    StreamWriter SW = new StreamWriter(DLrawdataPath);
                     SW.Write(SReader.ReadToEnd());
                     SW.Close();
                     SReader.Close();
 
                     // Process and section downloaded data
-                    hourlyProcessing(DLraw1rPath, swDLCsv, out emptyHourlydata);
+                    hourlyProcessing(DLrawdataPath, swDLCsv, out emptyHourlydata);
 
                     // if there is one hour data avaiable, then emptyData = false (no more emptyData)
                     if (!emptyHourlydata)
@@ -188,10 +188,10 @@ namespace KisDA
         }
 
 
-        private void hourlyProcessing(string DLraw1rPath, StreamWriter swDLCsv, out bool Empty)
+        private void hourlyProcessing(string DLrawdataPath, StreamWriter swDLCsv, out bool Empty)
         {
             // read the downloaded lines from the last one backwards
-            var lines = File.ReadAllLines(DLraw1rPath).Reverse();
+            var lines = File.ReadAllLines(DLrawdataPath).Reverse();
 
             int vehCnt = 0;  // count the valid vehicle number
             string s = "";
@@ -310,8 +310,7 @@ namespace KisDA
 
         String getRawCsvHeader()
         {
-            String s = "";
-            s = "VehID,StartTime,Millisec,LaneNo,ErrWarning,MoveStatus,FrontToFront,BackToFront,Duration,";
+            String s = "VehID,StartTime,Millisec,LaneNo,ErrWarning,MoveStatus,FrontToFront,BackToFront,Duration,";
             s += "VehLength(in),GVW(lb),Speed(mph),AxleCount,";
             s += "AxLW1(lb),AxRW1(lb),AxD1(in)";
 
@@ -521,8 +520,7 @@ namespace KisDA
 
             try
             {
-                String lastArcDate = "";
-                lastArcDate = utility.ini3.GetString("Parameters", "lastArcDate", "");
+                String lastArcDate = utility.ini3.GetString("Parameters", "lastArcDate", "");
                 dtLastArc = DateTime.Parse(lastArcDate);
             }
             catch (Exception ex)
