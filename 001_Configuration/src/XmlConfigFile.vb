@@ -518,7 +518,7 @@ Public Class XmlConfigFile
 
         ' temporary variables
         Dim node As XmlNode
-        Dim node2 As XmlElement
+        Dim sectionElement As XmlElement
         Dim nodeList As XmlNodeList
         Dim sectionNode As XmlNode
 
@@ -529,10 +529,10 @@ Public Class XmlConfigFile
         If sectionNode Is Nothing Then
             ' A write to a missing section creates it first, so writes do not fail merely because
             ' the section is absent.
-            node2 = m_Document.CreateElement(section)
+            sectionElement = m_Document.CreateElement(section)
             ' New sections are appended at the end of the document element, after any existing
             ' ones.
-            sectionNode = m_Document.DocumentElement.AppendChild(node2)
+            sectionNode = m_Document.DocumentElement.AppendChild(sectionElement)
 
             ' double checking if child node is created
             sectionNode = m_Document.DocumentElement.SelectSingleNode("/configuration/" & section)
@@ -704,7 +704,7 @@ Public Class XmlConfigFile
         key = XmlConvert.TitleEncode(key)
 
         ' create new node
-        Dim node As XmlElement = m_Document.CreateElement(XmlConvert.TitleEncode(key))
+        Dim node As XmlElement = m_Document.CreateElement(key)
 
         ' add the node
         Dim newNode As XmlNode = parent.AppendChild(node)

@@ -30,10 +30,9 @@ Public Class XmlConvert
             For Each flagMatch In flagExp.Matches(title)
 
                 flag = flagMatch.Value
-                replace = flag
                 ' The first UTF-16 little-endian byte is the low byte of the code, so a space
                 ' gives "_x0020_".
-                replace = "_x00" & Hex(ue.GetBytes(flag)(0)).ToString() & "_"
+                replace = "_x00" & Hex(ue.GetBytes(flag)(0)) & "_"
 
                 title = changeCharacter(title, flag, replace, True)
             Next
@@ -43,7 +42,7 @@ Public Class XmlConvert
         ' Title cannot be empty here, so index 0 exists.
         If Char.IsNumber(flag, 0) Then
 
-            replace = "_x00" & Hex(ue.GetBytes(flag)(0)).ToString() & "_"
+            replace = "_x00" & Hex(ue.GetBytes(flag)(0)) & "_"
             ' The first occurrence of the digit is the leading character itself.
             title = changeCharacter(title, flag, replace, True)
         End If
@@ -65,10 +64,9 @@ Public Class XmlConvert
             For Each replaceMatch In replaceExp.Matches(title)
 
                 replace = replaceMatch.Value
-                hexValue = replace
                 ' Mid from position 3 takes the four hex digits, so "_x0032_" gives &H0032, which
                 ' is "2".
-                hexValue = "&H" & Mid(hexValue, 3, 4)
+                hexValue = "&H" & Mid(replace, 3, 4)
                 replace = ChrW(CInt(hexValue))
                 title = changeCharacter(title, replaceMatch.Value, replace, True)
             Next
